@@ -10,6 +10,8 @@ Public Class Testy
         Assert.Equal(1, Tabela_Select("*", "sys.objects", "object_id = OBJECT_ID(N'[dbo].[JK_Import_RO3]')").Rows.Count)
         Assert.StartsWith("Import RO 3 [<demo> ver.", f.Text)
         Assert.Equal({"9,10", "12,11", "11,10", "8,5"}, {Kolejnosc_kolumn_dla_XLS, Kolejnosc_kolumn_dla_Patio, Kolejnosc_kolumn_dla_Patio2, Kolejnosc_kolumn_dla_Astra})
+        ' A parameter that is set keeps its value.
+        Assert.Equal(IO.Path.GetTempPath, JK_Rejestry.Rejestr_Odczytaj("Folder plików LOG eksportu"))
     End Sub
 
     <Fact>
@@ -94,43 +96,20 @@ Public Class Testy
         Assert.Equal("Uwagi Derform", d.Rows(0)("DoN_Uwagi"))
     End Sub
 
-    <Fact>
-    Public Sub Patio_czyta_i_generuje()
+    <Theory>
+    <InlineData("PATIO", 3, 3, 13, 12, 11)>
+    <InlineData("PATIO 2", 3, 3, 13, 11, 10)>
+    <InlineData("Astra", 8, 2, 11, 8, 5)>
+    Public Sub Uklad_czyta_i_generuje(_Uklad As String, _Wiersz_Uwag As Integer, _Kolumna_Uwag As Integer, _Pierwszy As Integer, _Ilosc As Integer, _Cena As Integer)
         Dim w = Pusty(19)
-        Ustaw(w(3), 3, "Uwagi PATIO")
-        Ustaw(w(13), 2, "KRZ-01", 12, 2.5, 11, 10.5)
-        Ustaw(w(14), 2, "STO-02", 12, 0, 11, 5)
-        Ustaw(w(15), 2, "PAR-03", 12, 1, 11, 99)
-        Ustaw(w(18), 2, "KRZ-01", 12, 7, 11, 1)
-        Dim d = Z_Arkusza(Program.RadioButton_Patio, w)
+        Ustaw(w(_Wiersz_Uwag), _Kolumna_Uwag, "Uwagi " & _Uklad)
+        Ustaw(w(_Pierwszy), 2, "KRZ-01", _Ilosc, 2.5, _Cena, 10.5)
+        Ustaw(w(_Pierwszy + 1), 2, "STO-02", _Ilosc, 0, _Cena, 5) ' no quantity
+        Ustaw(w(17), 2, "PAR-03", _Ilosc, 1, _Cena, 99) ' the last demo row
+        Ustaw(w(18), 2, "KRZ-01", _Ilosc, 7, _Cena, 1) ' past the demo rows
+        Dim d = Z_Arkusza(Program.GroupBox3.Controls.OfType(Of RadioButton).Single(Function(r) r.Text = _Uklad), w)
         Assert.Equal({"KRZ-01 2,5 10,5", "PAR-03 1 99"}, Pozycje(d))
-        Assert.Equal("Uwagi PATIO", d.Rows(0)("DoN_Uwagi"))
-    End Sub
-
-    <Fact>
-    Public Sub Patio2_czyta_i_generuje()
-        Dim w = Pusty(19)
-        Ustaw(w(3), 3, "Uwagi PATIO 2")
-        Ustaw(w(13), 2, "KRZ-01", 11, 2.5, 10, 10.5)
-        Ustaw(w(14), 2, "STO-02", 11, 0, 10, 5)
-        Ustaw(w(15), 2, "PAR-03", 11, 1, 10, 99)
-        Ustaw(w(18), 2, "KRZ-01", 11, 7, 10, 1)
-        Dim d = Z_Arkusza(Program.RadioButton_Patio2, w)
-        Assert.Equal({"KRZ-01 2,5 10,5", "PAR-03 1 99"}, Pozycje(d))
-        Assert.Equal("Uwagi PATIO 2", d.Rows(0)("DoN_Uwagi"))
-    End Sub
-
-    <Fact>
-    Public Sub Astra_czyta_i_generuje()
-        Dim w = Pusty(19)
-        Ustaw(w(8), 2, "Uwagi Astra")
-        Ustaw(w(11), 2, "KRZ-01", 8, 2.5, 5, 10.5)
-        Ustaw(w(12), 2, "STO-02", 8, 0, 5, 5)
-        Ustaw(w(17), 2, "PAR-03", 8, 1, 5, 99)
-        Ustaw(w(18), 2, "KRZ-01", 8, 7, 5, 1)
-        Dim d = Z_Arkusza(Program.RadioButton_Astra, w)
-        Assert.Equal({"KRZ-01 2,5 10,5", "PAR-03 1 99"}, Pozycje(d))
-        Assert.Equal("Uwagi Astra", d.Rows(0)("DoN_Uwagi"))
+        Assert.Equal("Uwagi " & _Uklad, d.Rows(0)("DoN_Uwagi"))
     End Sub
 
     <Fact>

@@ -5,7 +5,7 @@
 set -e
 cd "$(dirname "$0")"
 bash stubs/db/start.sh
-dotnet build src -o out -v q --nologo >/dev/null
+dotnet build src -o out -v q --nologo
 R=~/.mono/registry/CurrentUser/software/jk/jkimportro3
 mkdir -p $R
 cat >$R/values.xml <<EOX

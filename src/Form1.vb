@@ -47,6 +47,7 @@ Public Class Form1
             Dim srr As New IO.StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql.txt")
             Dim linia1 As String = ""
             linia1 = srr.ReadToEnd
+            srr.Close()
             Tabela_WykonajPolecenie(linia1)
         End If
     End Sub
@@ -67,13 +68,14 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Errors from generation are swallowed. The button is disabled either way, so the same data
+    ''' Errors that escape generation are shown. The button is disabled either way, so the same data
     ''' needs reloading before another import.
     ''' </summary>
     Private Sub Button_Zapisz_Click(sender As Object, e As EventArgs) Handles Button_Zapisz.Click
         Try
             Generuj_Dokumenty()
         Catch ex As Exception
+            JK_Komunikat(JK_Funkcje_Graficzne._Tlo.JK_Bialy, JK_Funkcje_Graficzne._Ikona.JK_Error, "Błąd", ex.Message)
         End Try
         Button_Zapisz.Enabled = False
 
@@ -100,6 +102,7 @@ Public Class Form1
                     ' cells get the names F1, F2 and so on. Row I=1 is therefore the second sheet
                     ' row.
                     connectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties='Excel 12.0;HDR=YES';"
+                    If excelConnection IsNot Nothing Then excelConnection.Close()
                     excelConnection = New OleDbConnection(connectionString)
                     excelConnection.Open()
                 Catch ex As Exception
@@ -202,13 +205,14 @@ Public Class Form1
             dataAdapter.Dispose()
             command.Dispose()
             ' The connection is disposed after one read. Choosing another sheet needs the file
-            ' opened again, which is why the sheet button is disabled after a successful read.
+            ' opened again, which is why the sheet button is disabled after every read.
             excelConnection.Close()
             excelConnection.Dispose()
             ' Fewer than 12 rows cannot hold the header block before the data rows, so the file is
             ' rejected.
             If _DataTable.Rows.Count < 12 Then
                 Button_Zapisz.Enabled = False
+                Button_WczytajArkusz.Enabled = False
                 JK_Progres_Ukryj(JK_Progres)
                 JK_Komunikat(JK_Funkcje_Graficzne._Tlo.JK_Bialy, JK_Funkcje_Graficzne._Ikona.JK_Error, "Błąd", "Sprawdź czy jest wybrany prawidłowy Typ i Format pliku do importu!")
             Else
@@ -218,7 +222,7 @@ Public Class Form1
                     If RadioButton_Patio.Checked Then
                         Try
                             If I = 3 Then
-                                UwagiDokumentuXLS = row.Item(3)
+                                UwagiDokumentuXLS = JK_Null(row.Item(3), "")
                             End If
                             ' Comparing this text with 0 converts it using the current culture, so
                             ' the dot becomes a comma for a comma-decimal locale; text that is not
@@ -248,7 +252,7 @@ Public Class Form1
                     ElseIf RadioButton_Patio2.Checked Then
                         Try
                             If I = 3 Then
-                                UwagiDokumentuXLS = row.Item(3)
+                                UwagiDokumentuXLS = JK_Null(row.Item(3), "")
                             End If
                             If Replace(JK_Null(row.Item(11), 0), ".", ",") > 0 Then
                                 If I > 12 And IIf(demo = True, I <= 17, True) Then
@@ -268,7 +272,7 @@ Public Class Form1
                     ElseIf RadioButton_Astra.Checked Then
                         Try
                             If I = 8 Then
-                                UwagiDokumentuXLS = row.Item(2)
+                                UwagiDokumentuXLS = JK_Null(row.Item(2), "")
                             End If
                             ' Astra data starts earlier, so demo mode allows I 11 to 17, at most
                             ' seven rows.
@@ -289,7 +293,7 @@ Public Class Form1
                         End Try
                     Else
                         If I = 9 Then
-                            UwagiDokumentuXLS = row.Item(3)
+                            UwagiDokumentuXLS = JK_Null(row.Item(3), "")
                         End If
                         If I > 12 And IIf(demo = True, I <= 17, True) Then
                             If Not IsDBNull(row("F1")) Then

@@ -204,7 +204,8 @@ Module GenerujDokumenty
             End If
 
 
-            Dim _Dodac_pozycje As Boolean = True
+            ' A row without a quantity has no product looked up, so it adds no position.
+            Dim _Dodac_pozycje As Boolean = _Szukaj
             If _Szukaj = True Then
                 Try
                     ' The product is looked up in this order: code, main barcode, extra barcodes,
@@ -327,6 +328,7 @@ Module GenerujDokumenty
                     Form1.TSL_Status.Text = "Dodano pozycje - " & Pozycja.TowarKod & "  ilość: " & CStr(Pozycja.Ilosc) & "  cena: " & CStr(Pozycja.CenaT)
                 Catch X As Exception
                     Dim _Odp As Object = 0
+                    Module_Form_Status.Form_Status_Dodaj_Opis("#C     błąd dodawania pozycji: " & _Wartosc_Kolumny_1c & " - " & X.Message)
                 End Try
             End If
         Next

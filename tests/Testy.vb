@@ -45,13 +45,15 @@ Public Class Testy
         Assert.Contains("Zapisano dokument RO/", Status())
 
         ' The stored unit is taken without asking; the demo version stops after five positions.
-        Wczytaj(f.RadioButton1, Zamowienia("NOWY-3|1|2|kpl", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "STO-02|1|1|szt"))
+        ' A position that can't be filled in is reported.
+        Wczytaj(f.RadioButton1, Zamowienia("NOWY-3|1|2|kpl", "KRZ-01|1|1|szt", "KRZ-01|1|brak|szt", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "STO-02|1|1|szt"))
         Komunikaty.Clear()
         d = Generuj()
         Assert.Equal(5, d.Rows.Count)
         Assert.Equal("OPAK", d.Rows(0)("Twr_JM"))
         Assert.Empty(Komunikaty)
         Assert.Contains("Wersja DEMO zapisuje tylko 5 pozycji dokumentu!", Status())
+        Assert.Contains("błąd dodawania pozycji: KRZ-01", Status())
     End Sub
 
     <Fact>
@@ -94,6 +96,14 @@ Public Class Testy
         Dim d = Z_Arkusza(Program.RadioButton2, w)
         Assert.Equal({"KRZ-01 2,5 10,5", "PAR-03 1 99"}, Pozycje(d))
         Assert.Equal("Uwagi Derform", d.Rows(0)("DoN_Uwagi"))
+
+        ' A sheet without a note; a row without a quantity adds no position.
+        w = Pusty(15)
+        Ustaw(w(13), 0, 1, 8, 5901234560011, 9, 1, 10, 1)
+        Ustaw(w(14), 0, 2, 8, 5901234560028, 9, 0, 10, 5)
+        d = Z_Arkusza(Program.RadioButton2, w)
+        Assert.Equal({"KRZ-01 1 1"}, Pozycje(d))
+        Assert.Equal("", d.Rows(0)("DoN_Uwagi"))
     End Sub
 
     <Theory>

@@ -32,11 +32,11 @@ Partial Class Form1
         Me.RadioButton_Patio2 = New System.Windows.Forms.RadioButton()
         Me.RadioButton_Astra = New System.Windows.Forms.RadioButton()
         Me.RadioButton_Patio = New System.Windows.Forms.RadioButton()
-        Me.RadioButton2 = New System.Windows.Forms.RadioButton()
+        Me.RadioButton_Derform = New System.Windows.Forms.RadioButton()
         Me.GroupBox_XLS = New System.Windows.Forms.GroupBox()
         Me.Button_WczytajArkusz = New System.Windows.Forms.Button()
         Me.ComboBox_Arkusz = New System.Windows.Forms.ComboBox()
-        Me.RadioButton1 = New System.Windows.Forms.RadioButton()
+        Me.RadioButton_Majewski = New System.Windows.Forms.RadioButton()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.GroupBox2.SuspendLayout()
@@ -113,9 +113,9 @@ Partial Class Form1
         Me.GroupBox3.Controls.Add(Me.RadioButton_Patio2)
         Me.GroupBox3.Controls.Add(Me.RadioButton_Astra)
         Me.GroupBox3.Controls.Add(Me.RadioButton_Patio)
-        Me.GroupBox3.Controls.Add(Me.RadioButton2)
+        Me.GroupBox3.Controls.Add(Me.RadioButton_Derform)
         Me.GroupBox3.Controls.Add(Me.GroupBox_XLS)
-        Me.GroupBox3.Controls.Add(Me.RadioButton1)
+        Me.GroupBox3.Controls.Add(Me.RadioButton_Majewski)
         Me.GroupBox3.Controls.Add(Me.Button_Zapisz)
         Me.GroupBox3.Controls.Add(Me.GroupBox2)
         Me.GroupBox3.Controls.Add(Me.Button_Wczytaj)
@@ -155,15 +155,15 @@ Partial Class Form1
         Me.RadioButton_Patio.Text = "PATIO"
         Me.RadioButton_Patio.UseVisualStyleBackColor = True
         '
-        'RadioButton2
+        'RadioButton_Derform
         '
-        Me.RadioButton2.AutoSize = True
-        Me.RadioButton2.Location = New System.Drawing.Point(111, 19)
-        Me.RadioButton2.Name = "RadioButton2"
-        Me.RadioButton2.Size = New System.Drawing.Size(62, 17)
-        Me.RadioButton2.TabIndex = 128
-        Me.RadioButton2.Text = "Derform"
-        Me.RadioButton2.UseVisualStyleBackColor = True
+        Me.RadioButton_Derform.AutoSize = True
+        Me.RadioButton_Derform.Location = New System.Drawing.Point(111, 19)
+        Me.RadioButton_Derform.Name = "RadioButton_Derform"
+        Me.RadioButton_Derform.Size = New System.Drawing.Size(62, 17)
+        Me.RadioButton_Derform.TabIndex = 128
+        Me.RadioButton_Derform.Text = "Derform"
+        Me.RadioButton_Derform.UseVisualStyleBackColor = True
         '
         'GroupBox_XLS
         '
@@ -202,17 +202,17 @@ Partial Class Form1
         Me.ComboBox_Arkusz.Size = New System.Drawing.Size(276, 21)
         Me.ComboBox_Arkusz.TabIndex = 95
         '
-        'RadioButton1
+        'RadioButton_Majewski
         '
-        Me.RadioButton1.AutoSize = True
-        Me.RadioButton1.Checked = True
-        Me.RadioButton1.Location = New System.Drawing.Point(24, 20)
-        Me.RadioButton1.Name = "RadioButton1"
-        Me.RadioButton1.Size = New System.Drawing.Size(69, 17)
-        Me.RadioButton1.TabIndex = 127
-        Me.RadioButton1.TabStop = True
-        Me.RadioButton1.Text = "Majewski"
-        Me.RadioButton1.UseVisualStyleBackColor = True
+        Me.RadioButton_Majewski.AutoSize = True
+        Me.RadioButton_Majewski.Checked = True
+        Me.RadioButton_Majewski.Location = New System.Drawing.Point(24, 20)
+        Me.RadioButton_Majewski.Name = "RadioButton_Majewski"
+        Me.RadioButton_Majewski.Size = New System.Drawing.Size(69, 17)
+        Me.RadioButton_Majewski.TabIndex = 127
+        Me.RadioButton_Majewski.TabStop = True
+        Me.RadioButton_Majewski.Text = "Majewski"
+        Me.RadioButton_Majewski.UseVisualStyleBackColor = True
         '
         'Timer1
         '
@@ -247,8 +247,8 @@ Partial Class Form1
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
-    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
-    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton_Derform As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton_Majewski As System.Windows.Forms.RadioButton
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents GroupBox_XLS As System.Windows.Forms.GroupBox
     Friend WithEvents ComboBox_Arkusz As ComboBox

@@ -54,7 +54,7 @@ Public Class Form1
 
     Private Sub Button_Wczytaj_Click(sender As Object, e As EventArgs) Handles Button_Wczytaj.Click
         Dim wynik As Boolean = False
-        If RadioButton1.Checked Then
+        If RadioButton_Majewski.Checked Then
             wynik = Wczytaj_plik_XML()
         Else
             wynik = Wczytaj_plik_XLS()

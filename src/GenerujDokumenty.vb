@@ -147,9 +147,9 @@ Module GenerujDokumenty
     Sub Dodaj_Pozycje_Faktury()
         Form_Status_Dodaj_Opis("Dodaję pozycje dokumentu...")
         Dim indeks As Integer = 0
-        ' RadioButton2 selects the spreadsheet layout. The final Else branches below handle the
-        ' key/value format.
-        Dim _Czy_XLS As Boolean = Form1.RadioButton2.Checked
+        ' The Derform, Patio, Patio 2 and Astra layouts each have their own branch below. The final
+        ' Else branches handle the key/value format of the XML order.
+        Dim _Czy_Derform As Boolean = Form1.RadioButton_Derform.Checked
 
         ' Each row is an ArrayList. The fixed-column formats hold cells by index. The remaining
         ' format holds key/value pairs that are read through Odszukaj_Wartosc.
@@ -169,7 +169,7 @@ Module GenerujDokumenty
                 End If
             End If
 
-            If _Czy_XLS Then
+            If _Czy_Derform Then
                 ' Spreadsheet barcodes can arrive as numbers. This format prints them as plain
                 ' digits, so 1.234567890123E+12 becomes "1234567890123".
                 _Wartosc_Kolumny_1c = Format(element(8), "################").Replace(vbCr, "").Replace(vbLf, "").Replace(vbTab, "")
@@ -188,7 +188,7 @@ Module GenerujDokumenty
             Form1.TSL_Status.Text = "szukam towar (" & indeks & "): " & _Wartosc_Kolumny_1c
             _Szukaj = False
 
-            If _Czy_XLS Then
+            If _Czy_Derform Then
                 ' The dot becomes a comma before the implicit numeric conversion, so "2.5" reads
                 ' as 2.5 under a comma-decimal culture. Only rows with a quantity above zero are
                 ' looked up.
@@ -223,7 +223,7 @@ Module GenerujDokumenty
                             Towar = _Sesja.CreateObject("CDN.Towary").Item("Twr_TwrID = " & _DataTable.Rows(0)("TwE_TwrID"))
                         Else
                             Try
-                                If _Czy_XLS Or Form1.RadioButton_Patio.Checked Or Form1.RadioButton_Astra.Checked Then
+                                If _Czy_Derform Or Form1.RadioButton_Patio.Checked Or Form1.RadioButton_Astra.Checked Then
                                     ' Quotes are removed from the catalogue number here. The
                                     ' key/value branch doubles them instead.
                                     Towar = _Sesja.CreateObject("CDN.Towary").Item("Twr_NumerKat = '" & element(2).ToString.Replace("'", "") & "'")
@@ -243,7 +243,7 @@ Module GenerujDokumenty
                                     Towary = Sesja.CreateObject("CDN.Towary")
                                     Towar = Towary.AddNew
 
-                                    If _Czy_XLS Or Form1.RadioButton_Patio.Checked Or Form1.RadioButton_Astra.Checked Then
+                                    If _Czy_Derform Or Form1.RadioButton_Patio.Checked Or Form1.RadioButton_Astra.Checked Then
                                         Towar.Stawka = 23
                                         Towar.Flaga = 2
                                         Towar.StawkaZak = 23
@@ -304,7 +304,7 @@ Module GenerujDokumenty
 
                     Pozycja.TowarID = Towar.ID
 
-                    If _Czy_XLS Then
+                    If _Czy_Derform Then
                         ' Each column-order string is "quantityIndex,priceIndex". For example,
                         ' "9,10" takes the quantity from element(9) and the price from
                         ' element(10). The string must be set before the import starts.
@@ -356,7 +356,7 @@ Module GenerujDokumenty
                 Faktura.TypDokumentu = 308
                 Faktura.Bufor = 1
 
-                If Form1.RadioButton1.Checked Then
+                If Form1.RadioButton_Majewski.Checked Then
                     Faktura.Uwagi = (Form1.Label_WczytanyPlik.Text)
                 Else
                     Faktura.Uwagi = UwagiDokumentuXLS

@@ -17,14 +17,14 @@ Public Class Testy
     <Fact>
     Public Sub XML_wczytuje_zamowienia_a_odrzuca_inny_plik()
         Dim f = Program()
-        Wczytaj(f.RadioButton1, Zamowienia("KRZ-01|2|10|szt", "STO-02|1|5|szt"))
+        Wczytaj(f.RadioButton_Majewski, Zamowienia("KRZ-01|2|10|szt", "STO-02|1|5|szt"))
         Assert.Equal(2, _wczytane_dane.Count)
         Assert.Equal({"ZaE_TwrEAN", "STO-02"}, _wczytane_dane(1)(1))
         Assert.True(f.Button_Zapisz.Enabled)
 
         Dim _Plik = IO.Path.Combine(IO.Path.GetTempPath, "jk_test_nie_xml.xml")
         IO.File.WriteAllText(_Plik, "to nie jest XML")
-        Wczytaj(f.RadioButton1, _Plik)
+        Wczytaj(f.RadioButton_Majewski, _Plik)
         Assert.Contains("Sprawdź czy jest wybrany prawidłowy Typ pliku do importu!", Komunikaty.Last)
         Assert.False(f.Button_Zapisz.Enabled)
     End Sub
@@ -33,7 +33,7 @@ Public Class Testy
     Public Sub Generuj_z_XML_znajduje_zaklada_towary_i_pamieta_jednostke()
         Dim f = Program()
         Dim _Plik = Zamowienia("KRZ-01|2.5|10.5|szt", "5909990000021|1|300|szt", "NOWY-1|3|12.5|kpl", "NOWY-2|4|1|SzT")
-        Wczytaj(f.RadioButton1, _Plik)
+        Wczytaj(f.RadioButton_Majewski, _Plik)
         Komunikaty.Clear()
         Odpowiedzi.Enqueue("opak")
         Dim d = Generuj()
@@ -46,7 +46,7 @@ Public Class Testy
 
         ' The stored unit is taken without asking; the demo version stops after five positions.
         ' A position that can't be filled in is reported.
-        Wczytaj(f.RadioButton1, Zamowienia("NOWY-3|1|2|kpl", "KRZ-01|1|1|szt", "KRZ-01|1|brak|szt", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "STO-02|1|1|szt"))
+        Wczytaj(f.RadioButton_Majewski, Zamowienia("NOWY-3|1|2|kpl", "KRZ-01|1|1|szt", "KRZ-01|1|brak|szt", "KRZ-01|1|1|szt", "KRZ-01|1|1|szt", "STO-02|1|1|szt"))
         Komunikaty.Clear()
         d = Generuj()
         Assert.Equal(5, d.Rows.Count)
@@ -59,7 +59,7 @@ Public Class Testy
     <Fact>
     Public Sub Odmowa_logowania_nic_nie_zapisuje_i_wylogowuje()
         Dim f = Program()
-        Wczytaj(f.RadioButton1, Zamowienia("KRZ-01|1|1|szt"))
+        Wczytaj(f.RadioButton_Majewski, Zamowienia("KRZ-01|1|1|szt"))
         JK_Rejestry.Rejestr_Zapisz("Nakladka_Haslo", JK_Kr("zle"))
         Try
             Assert.Equal(0, Generuj().Rows.Count)
@@ -93,7 +93,7 @@ Public Class Testy
         Ustaw(w(14), 8, 5901234560028, 9, 1, 10, 5) ' no F1: not an order row
         Ustaw(w(15), 0, 2, 2, "KAT-PAR-03", 8, 1234, 9, 1, 10, 99) ' found by catalogue number
         Ustaw(w(18), 0, 3, 8, 5901234560011, 9, 7, 10, 1) ' past the demo rows
-        Dim d = Z_Arkusza(Program.RadioButton2, w)
+        Dim d = Z_Arkusza(Program.RadioButton_Derform, w)
         Assert.Equal({"KRZ-01 2,5 10,5", "PAR-03 1 99"}, Pozycje(d))
         Assert.Equal("Uwagi Derform", d.Rows(0)("DoN_Uwagi"))
 
@@ -101,7 +101,7 @@ Public Class Testy
         w = Pusty(15)
         Ustaw(w(13), 0, 1, 8, 5901234560011, 9, 1, 10, 1)
         Ustaw(w(14), 0, 2, 8, 5901234560028, 9, 0, 10, 5)
-        d = Z_Arkusza(Program.RadioButton2, w)
+        d = Z_Arkusza(Program.RadioButton_Derform, w)
         Assert.Equal({"KRZ-01 1 1"}, Pozycje(d))
         Assert.Equal("", d.Rows(0)("DoN_Uwagi"))
     End Sub

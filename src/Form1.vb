@@ -45,8 +45,7 @@ Public Class Form1
         Dim Dtx As DataTable = Tabela_Select("*", "sys.objects", "object_id = OBJECT_ID(N'[dbo].[JK_Import_RO3]') AND type in (N'U')")
         If Dtx.Rows.Count = 0 Then
             Dim srr As New IO.StreamReader(JK_LastChar(My.Application.Info.DirectoryPath, "\") & "sql.txt")
-            Dim linia1 As String = ""
-            linia1 = srr.ReadToEnd
+            Dim linia1 As String = srr.ReadToEnd
             srr.Close()
             Tabela_WykonajPolecenie(linia1)
         End If
@@ -110,11 +109,9 @@ Public Class Form1
                     JK_Komunikat(JK_Funkcje_Graficzne._Tlo.JK_Bialy, JK_Funkcje_Graficzne._Ikona.JK_Error, "Błąd", ex.Message)
                 End Try
 
-                Dim data As New DataTable
-
                 ' The restrictions are catalog, schema, table name and type. "TABLE" limits the
                 ' list to sheets and named ranges.
-                data = excelConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+                Dim data As DataTable = excelConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
 
                 ComboBox_Arkusz.DataSource = data
                 ComboBox_Arkusz.DisplayMember = "TABLE_NAME"

@@ -73,7 +73,6 @@ Module GenerujDokumenty
         Try
             _Sesja.Save()
         Catch ex As Exception
-            Dim _Odp As Object = 0
             JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Blad, JK_Funkcje_Graficzne._Ikona.Blad, "Uwaga", ex.Message, "", JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
         End Try
 
@@ -284,7 +283,6 @@ Module GenerujDokumenty
                                     Form_Status_Dodaj_Opis("     dodałem towar: " & _Wartosc_Kolumny_1c)
                                 Catch z As Exception
                                     _Dodac_pozycje = False
-                                    Dim _Odp As Object = 0
                                     Module_Form_Status.Form_Status_Dodaj_Opis("#C     błąd dodawania towaru: " & _Wartosc_Kolumny_1c & " - " & z.Message)
                                 End Try
                             End Try
@@ -324,10 +322,9 @@ Module GenerujDokumenty
                         Pozycja.CenaT = Replace(Odszukaj_Wartosc(element, "ZaE_CenaUzgodniona"), ".", ",")
                     End If
 
-                    Form_Status_Dodaj_Opis("Dodano pozycje - " & Pozycja.TowarKod & "  ilość: " & CStr(Pozycja.Ilosc) & "  cena: " & CStr(Pozycja.CenaT))
-                    Form1.TSL_Status.Text = "Dodano pozycje - " & Pozycja.TowarKod & "  ilość: " & CStr(Pozycja.Ilosc) & "  cena: " & CStr(Pozycja.CenaT)
+                    Form_Status_Dodaj_Opis("Dodano pozycje - " & Pozycja.TowarKod & "  ilość: " & Pozycja.Ilosc & "  cena: " & Pozycja.CenaT)
+                    Form1.TSL_Status.Text = "Dodano pozycje - " & Pozycja.TowarKod & "  ilość: " & Pozycja.Ilosc & "  cena: " & Pozycja.CenaT
                 Catch X As Exception
-                    Dim _Odp As Object = 0
                     Module_Form_Status.Form_Status_Dodaj_Opis("#C     błąd dodawania pozycji: " & _Wartosc_Kolumny_1c & " - " & X.Message)
                 End Try
             End If
@@ -342,8 +339,7 @@ Module GenerujDokumenty
         GenerujDokumenty_BLAD = False
 
         Try
-            Dim x As Boolean = LogowanieAutomatyczne()
-            If x = True Then
+            If LogowanieAutomatyczne() Then
                 _Sesja = _Login.CreateSession()
 
                 Faktury = _Sesja.CreateObject("CDN.DokumentyHaMag", Nothing)
@@ -357,7 +353,7 @@ Module GenerujDokumenty
                 Faktura.Bufor = 1
 
                 If Form1.RadioButton_Majewski.Checked Then
-                    Faktura.Uwagi = (Form1.Label_WczytanyPlik.Text)
+                    Faktura.Uwagi = Form1.Label_WczytanyPlik.Text
                 Else
                     Faktura.Uwagi = UwagiDokumentuXLS
                 End If

@@ -73,7 +73,7 @@ Module GenerujDokumenty
         Try
             _Sesja.Save()
         Catch ex As Exception
-            JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Blad, JK_Funkcje_Graficzne._Ikona.Blad, "Uwaga", ex.Message, "", JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
+            JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Blad, JK_Funkcje_Graficzne._Ikona.Blad, "Uwaga", ex.Message)
         End Try
 
         LOG_Zapisz_do_LOGu("Zapisano do bazy.")

@@ -74,20 +74,16 @@ Public Module JK_Funkcje_Graficzne
     Public Enum _Button_Ikona
         JK_OK
         JK_Brak
-        OK = JK_OK
-        Brak = JK_Brak
     End Enum
 
     ''' <summary>
-    ''' Modal message box; "|" in the text breaks the line. The arguments after _Na_Wierzchu are
-    ''' taken for the callers' sake: a second and third button, a timeout and the owner.
+    ''' Modal message box; "|" in the text breaks the line. The second button is taken for the
+    ''' callers' sake.
     ''' </summary>
     Public Function JK_Komunikat(_Tlo_ As _Tlo, _Ikona_ As _Ikona, _Tytul As String, _Tekst As String,
             Optional _Przycisk1 As String = "", Optional _Ikona1 As _Button_Ikona = _Button_Ikona.JK_OK,
             Optional _Przycisk2 As String = "", Optional _Ikona2 As _Button_Ikona = _Button_Ikona.JK_Brak,
-            Optional _Na_Wierzchu As Boolean = True, Optional _Czas As Integer = -1, Optional _Domyslny As DialogResult = DialogResult.OK,
-            Optional _Pozycja As Integer = -1, Optional _Przycisk3 As String = "", Optional _Ikona3 As _Button_Ikona = _Button_Ikona.JK_Brak,
-            Optional _Wlasciciel As Form = Nothing) As DialogResult
+            Optional _Na_Wierzchu As Boolean = True) As DialogResult
         Using f As New Form With {.Text = _Tytul, .TopMost = _Na_Wierzchu, .FormBorderStyle = FormBorderStyle.FixedDialog,
                 .StartPosition = FormStartPosition.CenterScreen, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink,
                 .BackColor = If(_Tlo_ = _Tlo.JK_Zielony, Color.Honeydew, If(_Tlo_ = _Tlo.Blad, Color.MistyRose, Color.White))}
@@ -98,7 +94,7 @@ Public Module JK_Funkcje_Graficzne
             f.Controls.AddRange({_Obraz, _Opis, _OK})
             _OK.Location = New Point(56, Math.Max(_Opis.Bottom, _Obraz.Bottom) + 12)
             f.AcceptButton = _OK
-            Return f.ShowDialog(_Wlasciciel)
+            Return f.ShowDialog()
         End Using
     End Function
 
